@@ -141,9 +141,7 @@ Public Class Form1
                 WMP.URL = fd.FileName
                 WMP.Ctlcontrols.play()
 
-                ' Replace removes every occurrence of the extension in the name, not just the last
-                ' one.
-                filename = Replace(System.IO.Path.GetFileName(filepath), System.IO.Path.GetExtension(filepath), "")
+                filename = System.IO.Path.GetFileNameWithoutExtension(filepath)
 
                 ReadSub()
 
