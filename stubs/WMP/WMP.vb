@@ -73,7 +73,6 @@ Namespace AxWMPLib
         Inherits System.Windows.Forms.Control
         Implements System.ComponentModel.ISupportInitialize
 
-        Private file As String = ""
         Private state As WMPLib.WMPPlayState = WMPLib.WMPPlayState.wmppsUndefined
 
         Public Event PlayStateChange(ByVal sender As Object, ByVal e As _WMPOCXEvents_PlayStateChangeEvent)
@@ -94,10 +93,7 @@ Namespace AxWMPLib
 
         ' Setting the file rewinds to its start. An AVI file opens with RIFF, AVI, LIST, hdrl and
         ' avih; the avih data holds the microseconds per frame at byte 32 and the frames at 48.
-        Public Property URL() As String
-            Get
-                Return file
-            End Get
+        Public WriteOnly Property URL() As String
             Set(ByVal value As String)
                 Using reader As New System.IO.BinaryReader(System.IO.File.OpenRead(value))
                     reader.ReadBytes(32)
@@ -105,7 +101,6 @@ Namespace AxWMPLib
                     reader.ReadBytes(12)
                     Ctlcontrols.length = microSecondsPerFrame * reader.ReadUInt32() / 1000000
                 End Using
-                file = value
                 Ctlcontrols.Rewind()
             End Set
         End Property
