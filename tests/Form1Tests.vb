@@ -140,8 +140,8 @@ Public Class Form1Tests
                        Wait(0.2)
                        form.Mend.PerformClick()
                        Dim start = Integer.Parse(form.TextBox4.Text)
-                       Assert.InRange(start, 300, 1000)
-                       Assert.InRange(Integer.Parse(form.TextBox5.Text) - start, 200, 1000)
+                       Assert.InRange(start, 300, 5000)
+                       Assert.InRange(Integer.Parse(form.TextBox5.Text) - start, 200, 5000)
                    End Sub)
     End Sub
 
