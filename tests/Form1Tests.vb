@@ -1,5 +1,3 @@
-Imports System.Runtime.ExceptionServices
-
 Public Class Form1Tests
     Implements IDisposable
 

@@ -18,7 +18,7 @@ Namespace WMPLib
         Private ReadOnly player As AxWMPLib.AxWindowsMediaPlayer
         Private ReadOnly clock As New System.Diagnostics.Stopwatch
         Private WithEvents ticker As New System.Windows.Forms.Timer With {.Interval = 20}
-        Friend length As Double
+        Private length As Double
 
         Friend Sub New(ByVal player As AxWMPLib.AxWindowsMediaPlayer)
             Me.player = player
@@ -43,7 +43,9 @@ Namespace WMPLib
             player.SetState(WMPPlayState.wmppsPaused)
         End Sub
 
-        Friend Sub Rewind()
+        ' A new file of the given length in seconds starts at its beginning.
+        Friend Sub Open(ByVal length As Double)
+            Me.length = length
             If clock.IsRunning Then clock.Restart() Else clock.Reset()
         End Sub
 
@@ -99,9 +101,8 @@ Namespace AxWMPLib
                     reader.ReadBytes(32)
                     Dim microSecondsPerFrame As Double = reader.ReadUInt32()
                     reader.ReadBytes(12)
-                    Ctlcontrols.length = microSecondsPerFrame * reader.ReadUInt32() / 1000000
+                    Ctlcontrols.Open(microSecondsPerFrame * reader.ReadUInt32() / 1000000)
                 End Using
-                Ctlcontrols.Rewind()
             End Set
         End Property
 
