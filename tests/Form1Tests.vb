@@ -1,13 +1,23 @@
 Public Class Form1Tests
     Implements IDisposable
 
-    ' The modal dialogs of a run: each message box's text lands in messages and the box is closed;
-    ' a file dialog opens fileToOpen.
+    ' The modal dialogs of a run: each message box's text lands in messages and the box is closed
+    ' with answer; a file dialog opens fileToOpen.
     Private ReadOnly messages As New List(Of String)
+    Private answer As DialogResult = DialogResult.OK
     Private fileToOpen As String
     Private ReadOnly folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
 
+    ' The update server's stand-in, serving folder on the port that http_proxy names.
+    Private Const UpdatePort As Integer = 8765
+    Private server As Process
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & UpdatePort)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        If server IsNot Nothing Then server.Kill() : server.WaitForExit()
         IO.Directory.Delete(folder, True)
     End Sub
 
@@ -41,7 +51,7 @@ Public Class Form1Tests
         For Each dialog In Application.OpenForms.Cast(Of Form)().ToList()
             If dialog.GetType().Name = "MessageBoxForm" Then
                 messages.Add(dialog.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(dialog))
-                dialog.DialogResult = DialogResult.OK
+                dialog.DialogResult = answer
             ElseIf dialog.GetType().Name = "DialogForm" Then
                 dialog.Controls.OfType(Of ComboBox)().Single(Function(box) box.DropDownStyle = ComboBoxStyle.DropDown).Text = fileToOpen
                 dialog.AcceptButton.PerformClick()
@@ -72,6 +82,17 @@ Public Class Form1Tests
         End Using
         Return path
     End Function
+
+    ' Serves the update file with version and link, starting the server once it is written.
+    Private Sub Serve(ByVal version As String, ByVal link As String)
+        IO.Directory.CreateDirectory(IO.Path.Combine(folder, "softversion"))
+        IO.File.WriteAllText(IO.Path.Combine(folder, "softversion", "SSA_Maker.xml"), "<update><version>" & version & "</version><notes/><download>" & link & "</download></update>")
+        If server Is Nothing Then
+            Dim exe = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UpdateServer.exe")
+            server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}""", exe, UpdatePort, folder)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            server.StandardOutput.ReadLine()
+        End If
+    End Sub
 
     ' Lets the message loop run for a while, as the player's clock goes on.
     Private Shared Sub Wait(ByVal seconds As Double)
@@ -227,4 +248,31 @@ Public Class Form1Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CheckForUpdatesSaysTheServedVersionIsTheLatest()
+        Serve("2.0", "http://www.subtitles.example/")
+        RunProgram(Sub(form) form.Mupdate.PerformClick())
+        Assert.Equal("已经是最新版本。无需更新。", messages.Last())
+    End Sub
+
+    <Fact>
+    Public Sub AnotherVersionAsksAndOpensNothingOnNoNorALinkOfAnotherSchemeOnYes()
+        Const question = "不是最新版本。是否访问网站下载最新版本？"
+        RunProgram(Sub(form)
+                       Serve("2.1", "http://www.subtitles.example/")
+                       answer = DialogResult.No
+                       form.Mupdate.PerformClick()
+                       Assert.Equal(question, messages.Last())
+                       Serve("2.1", "ftp://www.subtitles.example/")
+                       answer = DialogResult.Yes
+                       form.Mupdate.PerformClick()
+                       Assert.Equal(question, messages.Last())
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CheckForUpdatesWithoutTheServerAsksToCheckTheNetwork()
+        RunProgram(Sub(form) form.Mupdate.PerformClick())
+        Assert.Equal("检查更新错误。请检查是否连接网络。", messages.Last())
+    End Sub
 End Class
