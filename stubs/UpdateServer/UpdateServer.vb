@@ -17,8 +17,9 @@ Module UpdateServer
                 Do Until reader.ReadLine() = ""
                 Loop
                 Dim file = IO.Path.Combine(folder, New Uri(New Uri("http://localhost/"), target).AbsolutePath.TrimStart("/"c))
-                Dim body = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), New Byte() {})
-                Dim head = Text.Encoding.ASCII.GetBytes(If(IO.File.Exists(file), "HTTP/1.0 200 OK", "HTTP/1.0 404 Not Found") & vbCrLf &
+                Dim found = IO.File.Exists(file)
+                Dim body = If(found, IO.File.ReadAllBytes(file), New Byte() {})
+                Dim head = Text.Encoding.ASCII.GetBytes(If(found, "HTTP/1.0 200 OK", "HTTP/1.0 404 Not Found") & vbCrLf &
                                                         "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
                 stream.Write(head, 0, head.Length)
                 stream.Write(body, 0, body.Length)
