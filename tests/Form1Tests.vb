@@ -12,7 +12,7 @@ Public Class Form1Tests
     Private Const UpdatePort As Integer = 8765
     Private server As Process
 
-    Public Sub New()
+    Shared Sub New()
         Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & UpdatePort)
     End Sub
 
