@@ -25,7 +25,7 @@ Public Class Form1
             Label8.Text = "(保存成功)"
 
         Catch ex As Exception
-
+            Label8.Text = "(保存失败)"
         End Try
     End Sub
 
@@ -42,7 +42,9 @@ Public Class Form1
 
             TextBox3.Text = My.Computer.FileSystem.ReadAllText(System.IO.Path.GetDirectoryName(filepath) & "\" & filename & ".ssa", System.Text.Encoding.UTF8)
         Catch ex As Exception
-
+            ' The box still holds the previous script, so no save may write it into this video's file.
+            filepath = ""
+            MsgBox(ex.Message, , "www.subtitles.example/")
         End Try
 
     End Sub
@@ -93,7 +95,7 @@ Public Class Form1
             ' Fix(ms / 10) / 100 gives seconds with two decimals, and the part after "." is the
             ' centiseconds: 3723450 ms gives "3723.45", so "45". A whole second has no "." and the
             ' catch sets "00".
-            mi = Split((Fix(ms / 10) / 100).ToString(), ".")(1)
+            mi = Split((Fix(ms / 10) / 100).ToString(System.Globalization.CultureInfo.InvariantCulture), ".")(1)
         Catch ex As Exception
             mi = "00"
         End Try
@@ -182,9 +184,9 @@ Public Class Form1
             ' empty.
             TextBox3.Text = TextBox3.Text & "Dialogue: Marked=0," & MSToTime(TextBox4.Text) & "," & MSToTime(TextBox5.Text) & ",*Default,NTP,0000,0000,0000,,"
             If CheckBox1.Checked = True Then
-                ' The karaoke length is in centiseconds: a start of 1000 ms and an end of 3500 ms
-                ' give {\K250}.
-                TextBox3.Text = TextBox3.Text & "{\K" & ((TextBox5.Text - TextBox4.Text) / 10).ToString & "}"
+                ' The karaoke length is the line's length in the centiseconds that MSToTime writes: a
+                ' start of 1000 ms and an end of 3500 ms give {\K250}.
+                TextBox3.Text = TextBox3.Text & "{\K" & (Fix(TextBox5.Text / 10) - Fix(TextBox4.Text / 10)).ToString & "}"
             End If
 
             TextBox3.Text = TextBox3.Text & Trim(ListBox1.SelectedItem) & vbCrLf

@@ -126,7 +126,15 @@ Public Class Form1Tests
                        IO.File.WriteAllText(script, "saved")
                        Choose(form.Mopen, clip)
                        Assert.Equal("saved", form.TextBox3.Text)
+                       IO.File.WriteAllText(IO.Path.Combine(folder, "other.ssa"), "other")
+                       Using IO.File.Open(IO.Path.Combine(folder, "other.ssa"), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
+                           Choose(form.Mopen, MakeClip("other.avi", 50))
+                       End Using
+                       Assert.Contains("other.ssa", messages.Last())
+                       form.Msave.PerformClick()
+                       Assert.Equal("请先浏览视频文件", messages.Last())
                    End Sub)
+        Assert.Equal("other", IO.File.ReadAllText(IO.Path.Combine(folder, "other.ssa")))
     End Sub
 
     <Fact>
@@ -188,6 +196,10 @@ Public Class Form1Tests
                        form.TextBox5.Text = "3500"
                        form.Minputsub.PerformClick()
                        Assert.EndsWith(",,{\K250}" & vbCrLf, form.TextBox3.Text)
+                       form.TextBox4.Text = "1005"
+                       form.TextBox5.Text = "3532"
+                       form.Minputsub.PerformClick()
+                       Assert.EndsWith(",00:00:01.00,00:00:03.53,*Default,NTP,0000,0000,0000,,{\K253}" & vbCrLf, form.TextBox3.Text)
                    End Sub)
     End Sub
 
@@ -202,8 +214,12 @@ Public Class Form1Tests
                        form.TextBox3.Text = "字幕"
                        form.Msave.PerformClick()
                        Assert.Equal("(保存成功)", form.Label8.Text)
+                       Assert.Equal(Text.Encoding.UTF8.GetPreamble().Concat(Text.Encoding.UTF8.GetBytes("字幕")), IO.File.ReadAllBytes(IO.Path.Combine(folder, "clip.ssa")))
+                       Using IO.File.Open(IO.Path.Combine(folder, "clip.ssa"), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
+                           form.Msave.PerformClick()
+                       End Using
+                       Assert.Equal("(保存失败)", form.Label8.Text)
                    End Sub)
-        Assert.Equal(Text.Encoding.UTF8.GetPreamble().Concat(Text.Encoding.UTF8.GetBytes("字幕")), IO.File.ReadAllBytes(IO.Path.Combine(folder, "clip.ssa")))
     End Sub
 
     <Fact>
@@ -235,6 +251,13 @@ Public Class Form1Tests
             Assert.Equal("01:02:03.45", form.MSToTime(3723450))
             Assert.Equal("01:02:03.40", form.MSToTime(3723400))
             Assert.Equal("00:00:01.00", form.MSToTime(1000))
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                Assert.Equal("01:02:03.45", form.MSToTime(3723450))
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
         End Using
     End Sub
 
