@@ -42,7 +42,8 @@ Public Class Form1
 
             TextBox3.Text = My.Computer.FileSystem.ReadAllText(System.IO.Path.GetDirectoryName(filepath) & "\" & filename & ".ssa", System.Text.Encoding.UTF8)
         Catch ex As Exception
-            ' The box still holds the previous script, so no save may write it into this video's file.
+            ' The box still holds the previous script, so no save may write it into this video's
+            ' file.
             filepath = ""
             MsgBox(ex.Message, , "www.subtitles.example/")
         End Try

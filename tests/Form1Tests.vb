@@ -117,6 +117,7 @@ Public Class Form1Tests
     Public Sub OpenVideoPlaysItAndShowsItsScriptCreatedWhenMissing()
         Dim clip = MakeClip("clip.avi", 50)
         Dim script = IO.Path.Combine(folder, "clip.ssa")
+        Dim otherScript = IO.Path.Combine(folder, "other.ssa")
         RunProgram(Sub(form)
                        Choose(form.Mopen, clip)
                        Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, form.WMP.playState)
@@ -126,15 +127,15 @@ Public Class Form1Tests
                        IO.File.WriteAllText(script, "saved")
                        Choose(form.Mopen, clip)
                        Assert.Equal("saved", form.TextBox3.Text)
-                       IO.File.WriteAllText(IO.Path.Combine(folder, "other.ssa"), "other")
-                       Using IO.File.Open(IO.Path.Combine(folder, "other.ssa"), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
+                       IO.File.WriteAllText(otherScript, "other")
+                       Using IO.File.Open(otherScript, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
                            Choose(form.Mopen, MakeClip("other.avi", 50))
                        End Using
                        Assert.Contains("other.ssa", messages.Last())
                        form.Msave.PerformClick()
                        Assert.Equal("请先浏览视频文件", messages.Last())
                    End Sub)
-        Assert.Equal("other", IO.File.ReadAllText(IO.Path.Combine(folder, "other.ssa")))
+        Assert.Equal("other", IO.File.ReadAllText(otherScript))
     End Sub
 
     <Fact>
