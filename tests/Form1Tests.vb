@@ -206,6 +206,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub SaveWritesTheScriptBesideTheVideoInUtf8()
+        Dim script = IO.Path.Combine(folder, "clip.ssa")
         RunProgram(Sub(form)
                        form.Msave.PerformClick()
                        Assert.Equal("请先浏览视频文件", messages.Last())
@@ -215,8 +216,8 @@ Public Class Form1Tests
                        form.TextBox3.Text = "字幕"
                        form.Msave.PerformClick()
                        Assert.Equal("(保存成功)", form.Label8.Text)
-                       Assert.Equal(Text.Encoding.UTF8.GetPreamble().Concat(Text.Encoding.UTF8.GetBytes("字幕")), IO.File.ReadAllBytes(IO.Path.Combine(folder, "clip.ssa")))
-                       Using IO.File.Open(IO.Path.Combine(folder, "clip.ssa"), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
+                       Assert.Equal(Text.Encoding.UTF8.GetPreamble().Concat(Text.Encoding.UTF8.GetBytes("字幕")), IO.File.ReadAllBytes(script))
+                       Using IO.File.Open(script, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
                            form.Msave.PerformClick()
                        End Using
                        Assert.Equal("(保存失败)", form.Label8.Text)
